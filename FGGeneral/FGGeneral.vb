@@ -1,8 +1,6 @@
-''' <summary>
-''' The shared data types that the agent and probe contracts carry as parameters and results.
-''' The contracts read none of their members, so each is an empty class here; WCF carries a
-''' public class with no members as a data contract.
-''' </summary>
+' The shared data types that the agent and probe contracts carry as parameters and results.
+' The contracts read none of their members, so each is an empty class here; WCF carries a
+' public class with no members as a data contract.
 Public Class agenconfigurationClass
 End Class
 Public Class SNMPMonitorConfiguration
