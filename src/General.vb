@@ -196,7 +196,7 @@ End Interface
 Public Enum InstallStateInfo
     <EnumMember()> Advertised = 1
     <EnumMember()> Absent = 2
-    <EnumMember()> Installed = 6
+    <EnumMember()> Installed = 5
     ''' <summary>
     ''' Negative values sit beside positive ones, so code must not treat sign or ordering as
     ''' meaning anything beyond the listed members.

@@ -52,7 +52,7 @@ Public Class ContractTests
         Assert.Equal("s1", Back(0).sessionID)
     End Sub
 
-    <Fact> Sub NegativeInstallStateTravelsAsObjectWithDeclaredKnownTypes()
+    <Fact> Sub InstallerStatesTravelAsObjectWithDeclaredKnownTypes()
         Dim KnownTypes = GetType(ICallBackEvtelinAgent).GetCustomAttributes(GetType(ServiceKnownTypeAttribute), False).
             Cast(Of ServiceKnownTypeAttribute)().Select(Function(a) a.Type)
         Dim Xml As String = Nothing
@@ -60,5 +60,8 @@ Public Class ContractTests
         Assert.Contains("i:type=""a:InstallStateInfo""", Xml)
         Assert.Contains(">BadConfiguration<", Xml)
         Assert.Equal(InstallStateInfo.BadConfiguration, Back)
+        ' The installer reports an installed product as 5.
+        Assert.Equal(InstallStateInfo.Installed, RoundTrip(CType(5, InstallStateInfo), GetType(Object), KnownTypes, Xml))
+        Assert.Contains(">Installed<", Xml)
     End Sub
 End Class
