@@ -44,7 +44,7 @@ End Class
     <OperationContract()> Function WMIGetMemoryInformation() As FGGeneral.MemoryData
     <OperationContract()> Function WMIGetVirtualMemoryInformation() As FGGeneral.MemoryData
     <OperationContract()> Function WMIgetPerformanceClasses() As List(Of String)
-    <OperationContract()> Shadows Function WMIgetPerformanceClassesAsWMIClassInformation() As List(Of WMIClassInformation)
+    <OperationContract()> Function WMIgetPerformanceClassesAsWMIClassInformation() As List(Of WMIClassInformation)
     <OperationContract()> Function WMIgetPerformanceCountersFromClass(ClassName As String) As List(Of String)
     <OperationContract()> Function WMIgetPerformanceCountersFromClassAsWMICounterInformation(ClassName As String) As List(Of WMICounterInformation)
     <OperationContract()> Function WMIgetAllInstancesFromClass(ClassName As String) As List(Of String)
@@ -60,16 +60,16 @@ End Class
 
     <OperationContract()> Function WMIQuery(WMIQueryString As String) As DataSet
     <OperationContract()> Function PowershellQuery(Host As String, Cred As FGGeneral.DeviceCredential, QueryString As String, Snapins As ArrayList, AuthenticationType As String) As FGGeneral.DataSetData
-    <OperationContract()> Shadows Function DiscoverHostResoucesPowerShellWindowsDHCP() As List(Of SNMPMonitorConfiguration)
+    <OperationContract()> Function DiscoverHostResoucesPowerShellWindowsDHCP() As List(Of SNMPMonitorConfiguration)
 
     ''' <summary>
     ''' The optional defaults are a VB compile-time feature and are not carried in the WCF
     ''' contract. A client built from the service metadata has to pass every argument.
     ''' </summary>
-    <OperationContract()> Shadows Function getHTTPStatus(URL As String, Optional Username As String = "", Optional Password As String = "", Optional Domain As String = "") As FGGeneral.SNMP_Data
-    <OperationContract()> Shadows Function getHTTPSStatus(URL As String, Optional Username As String = "", Optional Password As String = "", Optional Domain As String = "") As FGGeneral.SNMP_Data
-    <OperationContract()> Shadows Function getFTPStatus(Server As String, Username As String, Password As String, Pasv As Boolean, Folder As String) As FGGeneral.SNMP_Data
-    <OperationContract()> Shadows Function getTCPConnectStatus(DeviceID As String, Server As String, Port As Integer, Timeout As Integer) As FGGeneral.SNMP_Data
+    <OperationContract()> Function getHTTPStatus(URL As String, Optional Username As String = "", Optional Password As String = "", Optional Domain As String = "") As FGGeneral.SNMP_Data
+    <OperationContract()> Function getHTTPSStatus(URL As String, Optional Username As String = "", Optional Password As String = "", Optional Domain As String = "") As FGGeneral.SNMP_Data
+    <OperationContract()> Function getFTPStatus(Server As String, Username As String, Password As String, Pasv As Boolean, Folder As String) As FGGeneral.SNMP_Data
+    <OperationContract()> Function getTCPConnectStatus(DeviceID As String, Server As String, Port As Integer, Timeout As Integer) As FGGeneral.SNMP_Data
 
 End Interface
 
