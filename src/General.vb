@@ -132,7 +132,7 @@ End Interface
     ''' cannot return a value, so the agent never learns whether the event was stored or
     ''' rejected.
     ''' </summary>
-    <OperationContract(isoneway:=True)> Sub AgentSendEventDbQueueOneWay(DeviceID As String, IPAddress As String, Eventdata As FGGeneral.DbQueueData)
+    <OperationContract(IsOneWay:=True)> Sub AgentSendEventDbQueueOneWay(DeviceID As String, IPAddress As String, Eventdata As FGGeneral.DbQueueData)
     <OperationContract()> Sub AgentSendResponseTime(DeviceID As String, IPAddress As String, ResponseTime As Integer)
     <OperationContract()> Function Agent_getAllLoadedMonitors(DeviceID As String, IPAddress As String) As FGGeneral.SnmpMonitorList
     <OperationContract()> Function Agent_getAllLoadedInterfaces(DeviceID As String, IPAddress As String) As List(Of FGGeneral.SNMP_InterfaceTraffic)
@@ -192,7 +192,7 @@ End Interface
 ''' <summary>
 ''' The fixed contract name keeps the wire name stable if the .NET type is renamed.
 ''' </summary>
-<DataContract([Name]:="InstallStateInfo")>
+<DataContract(Name:="InstallStateInfo")>
 Public Enum InstallStateInfo
     <EnumMember()> Advertised = 1
     <EnumMember()> Absent = 2
